@@ -1,0 +1,42 @@
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.SessionState
+Public Class Common_SSEEventSource
+    Inherits System.Web.UI.Page
+    Implements System.Web.SessionState.IRequiresSessionState
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim date_obj As DateTime
+        Dim str_PrData As String
+
+
+        date_obj = DateTime.Now
+
+        str_PrData = ""
+
+        Try
+            Response.ContentType = "text/event-stream"
+
+            ' The loop ends one minute after the request started, and then the connection is
+            ' closed.
+            Do While date_obj.AddMinutes(1) > DateTime.Now
+                If Session("PrData") <> "" Then
+                    ' Only a changed, non-empty value is sent, so repeats are skipped.
+                    If str_PrData <> Session("PrData") Then
+                        ' An event is a data line closed by a blank line, hence the two line
+                        ' feeds.
+                        Response.Write($"data: {Session("PrData")}{vbLf & vbLf}")
+                        str_PrData = Session("PrData")
+                    End If
+                End If
+                Response.Flush()
+            Loop
+            Response.Close()
+        Catch ex As Exception
+            Dim GenFun As New GenFunction
+            GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+        End Try
+
+    End Sub
+
+End Class
