@@ -1,0 +1,58 @@
+' Runs the page's class, as the web server calls it, in an ASP.NET domain hosted on the site folder src/.
+Public Class Tests
+    Inherits MarshalByRefObject
+
+    Shared Function Main() As Integer
+        Dim site As String = Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory & "..")
+        Dim failed As Integer = CType(ApplicationHost.CreateApplicationHost(GetType(Tests), "/", site), Tests).Run()
+        Console.WriteLine($"{2 - failed} passed, {failed} failed")
+        Return failed
+    End Function
+
+    Function Run() As Integer
+        Dim failed As Integer = 0
+        For Each test As Func(Of Boolean) In {New Func(Of Boolean)(AddressOf StreamSendsEachNewValue), AddressOf ErrorIsLogged}
+            Try
+                If test() Then Continue For
+            Catch ex As Exception
+                Console.WriteLine(ex)
+            End Try
+            Console.WriteLine("FAILED: " & test.Method.Name)
+            failed += 1
+        Next
+        Return failed
+    End Function
+
+    Function Serve(ByVal items As SessionStateItemCollection, ByVal writer As StringWriter) As HttpContext
+        Dim context As New HttpContext(New SimpleWorkerRequest("Common/SSEEventSource.aspx", "", writer))
+        SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", items, Nothing, 1, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
+        HttpContext.Current = context
+        Call New ASP.common_sseeventsource_aspx().ProcessRequest(context)
+        Return context
+    End Function
+
+    ' Takes the page's minute while another thread sets PrData to "alpha", "alpha", "beta".
+    Function StreamSendsEachNewValue() As Boolean
+        Dim items As New SessionStateItemCollection, writer As New StringWriter
+        items("PrData") = ""
+        Call New Thread(Sub()
+                            For Each value As String In {"alpha", "alpha", "beta"}
+                                Thread.Sleep(2000)
+                                items("PrData") = value
+                            Next
+                        End Sub).Start()
+        Dim context As HttpContext = Serve(items, writer)
+        Return writer.ToString() = $"data: alpha{vbLf}{vbLf}data: beta{vbLf}{vbLf}" AndAlso context.Response.ContentType = "text/event-stream"
+    End Function
+
+    ' An Integer PrData fails the page's comparison with "".
+    Function ErrorIsLogged() As Boolean
+        Dim log As String = HttpRuntime.AppDomainAppPath & "ErrorLog.txt", items As New SessionStateItemCollection
+        Dim before As String = If(File.Exists(log), File.ReadAllText(log), "")
+        items("PrData") = 42
+        Dim context As HttpContext = Serve(items, New StringWriter)
+        Dim entry As String = File.ReadAllText(log).Substring(before.Length)
+        Return entry.Contains("Page_Load") AndAlso entry.Contains("Exception Path : " & context.Request.RawUrl)
+    End Function
+
+End Class
