@@ -4,14 +4,12 @@ Public Class Tests
 
     Shared Function Main() As Integer
         Dim site As String = Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory & "..")
-        Dim failed As Integer = CType(ApplicationHost.CreateApplicationHost(GetType(Tests), "/", site), Tests).Run()
-        Console.WriteLine($"{2 - failed} passed, {failed} failed")
-        Return failed
+        Return CType(ApplicationHost.CreateApplicationHost(GetType(Tests), "/", site), Tests).Run()
     End Function
 
     Function Run() As Integer
-        Dim failed As Integer = 0
-        For Each test As Func(Of Boolean) In {New Func(Of Boolean)(AddressOf StreamSendsEachNewValue), AddressOf ErrorIsLogged}
+        Dim failed As Integer = 0, tests As Func(Of Boolean)() = {AddressOf StreamSendsEachNewValue, AddressOf ErrorIsLogged}
+        For Each test As Func(Of Boolean) In tests
             Try
                 If test() Then Continue For
             Catch ex As Exception
@@ -20,6 +18,7 @@ Public Class Tests
             Console.WriteLine("FAILED: " & test.Method.Name)
             failed += 1
         Next
+        Console.WriteLine($"{tests.Length - failed} passed, {failed} failed")
         Return failed
     End Function
 
