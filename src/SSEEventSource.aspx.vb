@@ -3,7 +3,8 @@ Imports System.Web.UI
 Imports System.Web.SessionState
 Public Class Common_SSEEventSource
     Inherits System.Web.UI.Page
-    Implements System.Web.SessionState.IRequiresSessionState
+    ' Read-only: the session is not locked, so another request can set PrData while the stream runs.
+    Implements System.Web.SessionState.IReadOnlySessionState
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim date_obj As DateTime

@@ -26,7 +26,8 @@ Public Class Tests
         Dim context As New HttpContext(New SimpleWorkerRequest("Common/SSEEventSource.aspx", "", writer))
         SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", items, Nothing, 1, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
         HttpContext.Current = context
-        Call New ASP.common_sseeventsource_aspx().ProcessRequest(context)
+        context.Handler = New ASP.common_sseeventsource_aspx()
+        context.Handler.ProcessRequest(context)
         Return context
     End Function
 
@@ -41,7 +42,8 @@ Public Class Tests
                             Next
                         End Sub).Start()
         Dim context As HttpContext = Serve(items, writer)
-        Return writer.ToString() = $"data: alpha{vbLf}{vbLf}data: beta{vbLf}{vbLf}" AndAlso context.Response.ContentType = "text/event-stream"
+        Return writer.ToString() = $"data: alpha{vbLf}{vbLf}data: beta{vbLf}{vbLf}" AndAlso context.Response.ContentType = "text/event-stream" AndAlso
+            TypeOf context.Handler Is IReadOnlySessionState ' so that the session module locks out no request that sets PrData
     End Function
 
     ' An Integer PrData fails the page's comparison with "".
