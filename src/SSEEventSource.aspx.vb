@@ -21,13 +21,15 @@ Public Class Common_SSEEventSource
             ' The loop ends one minute after the request started, and then the connection is
             ' closed.
             Do While date_obj.AddMinutes(1) > DateTime.Now
-                If Session("PrData") <> "" Then
+                ' Read once a pass, as another request of the session may change it meanwhile.
+                Dim obj_PrData As Object = Session("PrData")
+                If obj_PrData <> "" Then
                     ' Only a changed, non-empty value is sent, so repeats are skipped.
-                    If str_PrData <> Session("PrData") Then
+                    If str_PrData <> obj_PrData Then
                         ' An event is a data line closed by a blank line, hence the two line
                         ' feeds.
-                        Response.Write($"data: {Session("PrData")}{vbLf & vbLf}")
-                        str_PrData = Session("PrData")
+                        Response.Write($"data: {obj_PrData}{vbLf & vbLf}")
+                        str_PrData = obj_PrData
                     End If
                 End If
                 Response.Flush()

@@ -31,14 +31,14 @@ Public Class Tests
         Return context
     End Function
 
-    ' Takes the page's minute while another thread sets PrData to "alpha", "alpha", "beta".
+    ' Takes the page's minute while another thread sets PrData to "alpha" and "" by turns, then "beta".
     Function StreamSendsEachNewValue() As Boolean
         Dim items As New SessionStateItemCollection, writer As New StringWriter
         items("PrData") = ""
         Call New Thread(Sub()
-                            For Each value As String In {"alpha", "alpha", "beta"}
-                                Thread.Sleep(2000)
-                                items("PrData") = value
+                            For i As Integer = 0 To 40
+                                Thread.Sleep(50)
+                                items("PrData") = If(i = 40, "beta", If(i Mod 2 = 0, "alpha", ""))
                             Next
                         End Sub).Start()
         Dim context As HttpContext = Serve(items, writer)
